@@ -477,8 +477,8 @@ Partial Public Class FrmCANet
         OpenFileDialog1.FileName = ""
         If OpenFileDialog1.ShowDialog() = DialogResult.OK Then
             filename = OpenFileDialog1.FileName
-            ' The IP value in [Setting] becomes the text of tree node key "1".
-            ip = Gloable.ReadINI(filename, "Setting", "IP")
+            ' The IP Address value in [Setting] becomes the text of tree node key "1".
+            ip = Gloable.ReadINI(filename, "Setting", "IP Address")
             TreeViewDevices.Nodes.Clear()
             TreeViewDevices.Nodes.Add("1", ip, 1, 1)
             TreeViewDevices.Nodes("1").Nodes.Add(mTVDevice1)
