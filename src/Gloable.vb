@@ -59,7 +59,7 @@ Module Gloable
                 Return ""
             End If
             rStr = tmp(iP).ToUpper
-            If rStr.StartsWith(mContent) = True Then
+            If rStr.StartsWith(mContent & "=") = True Then
 
                 Return tmp(iP).Substring(mContent.Length + 1)
             End If
