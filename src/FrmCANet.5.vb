@@ -149,13 +149,14 @@ Partial Public Class FrmCANet
     End Sub
 
     ''' <summary>
-    ''' Unlike the CAN lists, this handler never changes the visibility of panelComm or
-    ''' gpbFilter_V3, so it relies on the panel already being shown.
+    ''' Like the CAN lists, this handler shows panelComm for the picked row; the visibility of
+    ''' gpbFilter_V3 is left unchanged.
     ''' </summary>
     Private Sub ListViewComm_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ListViewComm.SelectedIndexChanged
         For Each lvi As ListViewItem In ListViewComm.SelectedItems
             labComName.Text = lvi.SubItems(0).Text
             txtComEdit.Text = lvi.SubItems(1).Text
+            panelComm.Visible = True
             Select Case labComName.Text
                 Case "IP Address"
                     If Gloable.GUI = "zh" Then
