@@ -339,8 +339,7 @@ Partial Public Class FrmCANet
 
     ''' <summary>
     ''' Wi-Fi variant of doWithUpload with the same header check and &amp;HA layout. Here &amp;HD
-    ''' replies fill ListViewComm rows 0 to 11, Can Baud is shown in hex, and no UDP pair parameters
-    ''' are handled.
+    ''' replies fill ListViewComm rows 0 to 11, and no UDP pair parameters are handled.
     ''' </summary>
     Public Sub doWithUploadWifi()
         Dim iPos As Integer
@@ -459,11 +458,9 @@ Partial Public Class FrmCANet
                             Case 1
                                 gCANSet(Me.readBuffer(7) - 1).CanBaud = gVal
                                 If Me.readBuffer(7) = 1 Then
-                                    ' Shown in hex here, unlike the decimal text in doWithUpload:
-                                    ' a value of 500 appears as "1F4".
-                                    ListViewCan1.Items(1).SubItems(1).Text = Hex(gCANSet(Me.readBuffer(7) - 1).CanBaud)
+                                    ListViewCan1.Items(1).SubItems(1).Text = gCANSet(Me.readBuffer(7) - 1).CanBaud.ToString
                                 Else
-                                    ListViewCan2.Items(1).SubItems(1).Text = Hex(gCANSet(Me.readBuffer(7) - 1).CanBaud)
+                                    ListViewCan2.Items(1).SubItems(1).Text = gCANSet(Me.readBuffer(7) - 1).CanBaud.ToString
                                 End If
 
 
