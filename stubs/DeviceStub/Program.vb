@@ -70,7 +70,7 @@ Module Program
             Store(0, 8, 0, {1})                   ' data mode
         End If
         For ch As Integer = 1 To 2
-            Store(ch, 1, 0, Number(2 + ch))       ' CAN baud index
+            Store(ch, 1, 0, Number(If(ch = 1, 3, 12)))  ' CAN baud index: 500K, 20K
             Store(ch, 2, 0, Number(4000 + ch))    ' TCP port
             Store(ch, 3, 0, Number(0))            ' CAN mode
             Store(ch, 4, 0, Number(2))            ' filter count
