@@ -4,12 +4,15 @@ Public Class Device
 
     Private Shared lastHost As Integer = 0
     Public ReadOnly Address As String
+    ' The address less its last part, "127.0.1." for 127.0.1.5.
+    Public ReadOnly Network As String
     Private ReadOnly stub As New Process()
     Private ReadOnly lines As New List(Of String)
 
     Public Sub New(ByVal ParamArray args() As String)
         lastHost += 1
-        Address = "127.0.1." & lastHost
+        Network = "127.0.1."
+        Address = Network & lastHost
         Dim exe As String = IO.Path.Combine(IO.Path.GetDirectoryName(GetType(Device).Assembly.Location), "DeviceStub.exe")
         stub.StartInfo = New ProcessStartInfo("mono", """" & exe & """ --address " & Address & " " & String.Join(" ", args))
         stub.StartInfo.UseShellExecute = False

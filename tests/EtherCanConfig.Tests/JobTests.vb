@@ -55,7 +55,7 @@ Public Class JobTests
         Using device As New Device("--version", "5,0,1,0"), form As FrmCANet = Connect(Wired, device.Address)
             Click(form.btnUpLoad)
             Assert.Equal({"UpLoad Data Success!"}, Shown.ToArray())
-            Dim net As String = device.Address.Substring(0, device.Address.LastIndexOf("."c) + 1)
+            Dim net As String = device.Network
             Assert.Equal({Spaced(device.Address), Spaced(net & "254"), " 255. 255. 255. 0"}, Values(form.ListViewComm))
             Assert.Equal({"4001", "3", "0", "2", "1", Spaced(net & "100"), "8001", Spaced(net & "111"), "8011", Spaced(net & "112"), "8012", Spaced(net & "113"), "8013"}, Values(form.ListViewCan1))
             Assert.Equal({"4002", "12", "0", "2", "1", Spaced(net & "101"), "8002", Spaced(net & "121"), "8021", Spaced(net & "122"), "8022", Spaced(net & "123"), "8023"}, Values(form.ListViewCan2))
@@ -75,7 +75,7 @@ Public Class JobTests
         Using device As New Device("--model", "1"), form As FrmCANet = Connect(WiFi, device.Address)
             Click(form.btnUpLoad)
             Assert.Equal({"Read param success!"}, Shown.ToArray())
-            Dim net As String = device.Address.Substring(0, device.Address.LastIndexOf("."c) + 1)
+            Dim net As String = device.Network
             Dim pad As Func(Of String, String) = Function(s) s.PadRight(20, Chr(0))
             Assert.Equal({Spaced(device.Address), Spaced(net & "254"), " 255. 255. 255. 0", Spaced(net & "254"), " 0",
                           pad("Workshop"), " 3", pad("12345678"), " 2", pad("Office"), pad("87654321"), " 1"}, Values(form.ListViewComm))
