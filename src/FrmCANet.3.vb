@@ -44,11 +44,11 @@ Partial Public Class FrmCANet
 	End Sub
 	Function Connect(ByVal mip As String) As Boolean
 		mIPAddress = mip
-		' IPAddress.Parse runs outside the Try, so the address must be a literal IP. A malformed
-		' string throws to the caller instead of returning False.
-		Dim ipAd As IPAddress = IPAddress.Parse(mIPAddress)
-		Dim ipEp As IPEndPoint = New IPEndPoint(ipAd, mPort)
 		Try
+			' The address must be a literal IP. A malformed string throws into the Catch, which
+			' returns False.
+			Dim ipAd As IPAddress = IPAddress.Parse(mIPAddress)
+			Dim ipEp As IPEndPoint = New IPEndPoint(ipAd, mPort)
 			' The TcpClient constructor connects synchronously and throws on refusal or timeout,
 			' which the Catch turns into False. The loop below then waits at most 1000 ms for
 			' Connected.

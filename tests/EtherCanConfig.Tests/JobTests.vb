@@ -44,10 +44,12 @@ Public Class JobTests
             Assert.Equal({"Device type fault"}, Shown.ToArray())
             Assert.False(form.btnUpLoad.Enabled Or form.btnDownLoad.Enabled Or form.btnOpen.Enabled Or form.btnSaveAs.Enabled)
         End Using
-        Using form As FrmCANet = Connect(Wired, "127.0.2.1")
-            Assert.Equal({"Device Connect Fault"}, Shown.ToArray())
-            Assert.True(form.btnConnect.Enabled)
-        End Using
+        For Each address As String In {"127.0.2.1", "127.0.2."}
+            Using form As FrmCANet = Connect(Wired, address)
+                Assert.Equal({"Device Connect Fault"}, Shown.ToArray())
+                Assert.True(form.btnConnect.Enabled)
+            End Using
+        Next
     End Sub
 
     <Fact>
