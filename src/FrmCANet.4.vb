@@ -577,8 +577,8 @@ Partial Public Class FrmCANet
                     Me.ListViewCan2.Dock = DockStyle.Fill
                     Me.panelComm.Visible = True
                 Case Else
+                    Me.panelComm.Visible = False
             End Select
-            Me.panelComm.Visible = False
         End If
     End Sub
 End Class

@@ -93,7 +93,7 @@ Public Class JobTests
             Click(form.btnUpLoad)
             PickNode(form, "CAN2 Info")
             Assert.Equal("CAN2 Info", form.labItems.Text)
-            Assert.True(form.ListViewCan2.Visible And Not form.ListViewCan1.Visible And Not form.ListViewComm.Visible)
+            Assert.True(form.ListViewCan2.Visible And Not form.ListViewCan1.Visible And Not form.ListViewComm.Visible And form.panelComm.Visible)
             GUI = "zh"
             PickRow(form.ListViewCan2, "Tcp Port")
             Assert.Equal({"Tcp Port", "4002", "设置Tcp Server模式的tcp端口号,Can2默认值：4002"},
