@@ -603,6 +603,7 @@ Partial Public Class FrmCANet
                 ElseIf ts.TotalMilliseconds > 4000 Then
                     mTcp.Client.Close()
                     isConnect = False
+                    btnConnect.Enabled = True
                     MsgBox("down Device app Fault!")
                     Return False
                 End If
