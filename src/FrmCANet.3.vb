@@ -49,6 +49,8 @@ Partial Public Class FrmCANet
 			' returns False.
 			Dim ipAd As IPAddress = IPAddress.Parse(mIPAddress)
 			Dim ipEp As IPEndPoint = New IPEndPoint(ipAd, mPort)
+			' The client of an earlier connection is closed first, which ends its read.
+			mTcp.Client.Close()
 			' The TcpClient constructor connects synchronously and throws on refusal or timeout,
 			' which the Catch turns into False. The loop below then waits at most 1000 ms for
 			' Connected.
@@ -64,7 +66,7 @@ Partial Public Class FrmCANet
 			If mTcp.Client.Connected Then
 				' Exactly one read is kept outstanding from here on. DoRead re-arms it after each
 				' packet.
-				mTcp.GetStream().BeginRead(readBuffer, 0, READ_BUFFER_SIZE, AddressOf DoRead, Nothing)
+				mTcp.GetStream().BeginRead(readBuffer, 0, READ_BUFFER_SIZE, AddressOf DoRead, mTcp)
 				Return True
 			Else
 				Return False
@@ -99,9 +101,11 @@ Partial Public Class FrmCANet
 
     Private Sub DoRead(ByVal ar As IAsyncResult)
         Dim readLen As Integer, i As Integer, str As String = ""
+        ' The read belongs to the client that started it, which mTcp may no longer be.
+        Dim tcp As TcpClient = ar.AsyncState
         Try
-            SyncLock mTcp.GetStream()
-                readLen = mTcp.GetStream().EndRead(ar)
+            SyncLock tcp.GetStream()
+                readLen = tcp.GetStream().EndRead(ar)
             End SyncLock
             recLen = readLen
 
@@ -126,10 +130,10 @@ Partial Public Class FrmCANet
                 ' The next read is re-armed into the same readBuffer before this callback returns,
                 ' so a waiting caller must copy the fields it needs before another packet lands. A
                 ' zero-length read (peer closed) is not re-armed, and receiving stops.
-                mTcp.GetStream().BeginRead(readBuffer, 0, READ_BUFFER_SIZE, AddressOf DoRead, Nothing)
+                tcp.GetStream().BeginRead(readBuffer, 0, READ_BUFFER_SIZE, AddressOf DoRead, tcp)
             End If
         Catch e As Exception
-            mTcp.Client.Close()
+            tcp.Client.Close()
         End Try
     End Sub
 
