@@ -205,9 +205,14 @@ Partial Public Class FrmCANet
             Dim FileName As String  '所选择文件所在的目录
             FileName = OpenFileDialog1.FileName
             myStream = System.IO.File.OpenRead(FileName)
-            tLens = CType(myStream.Length, Int32)  '文件的长度基本上不会超出65535
-            rLens = myStream.Read(mBuf, 0, tLens)
-            myStream.Close()
+            Try
+                tLens = CType(myStream.Length, Int32)  '文件的长度基本上不会超出65535
+                rLens = myStream.Read(mBuf, 0, tLens)
+            Catch ex As Exception
+                Return False
+            Finally
+                myStream.Close()
+            End Try
         Else
             Return False
         End If
@@ -502,9 +507,14 @@ Partial Public Class FrmCANet
             Dim FileName As String  '所选择文件所在的目录
             FileName = OpenFileDialog1.FileName
             myStream = System.IO.File.OpenRead(FileName)
-            tLens = CType(myStream.Length, Int32)  '文件的长度基本上不会超出65535
-            rLens = myStream.Read(mBuf, 0, tLens)
-            myStream.Close()
+            Try
+                tLens = CType(myStream.Length, Int32)  '文件的长度基本上不会超出65535
+                rLens = myStream.Read(mBuf, 0, tLens)
+            Catch ex As Exception
+                Return False
+            Finally
+                myStream.Close()
+            End Try
         Else
             Return False
         End If
