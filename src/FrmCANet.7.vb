@@ -585,7 +585,7 @@ Partial Public Class FrmCANet
         mBuf(0) = &HAA
         mBuf(1) = 30  '6*5=30
 
-        For i As Short = 0 To 5 Step 1
+        For i As Short = 0 To 4 Step 1
             mBuf(2 + 6 * i) = &H1
             mBuf(3 + 6 * i) = i + 1
             mBuf(4 + 6 * i) = &H40
@@ -603,7 +603,7 @@ Partial Public Class FrmCANet
         mBuf(0) = &HAA
         mBuf(1) = 30  '6*5=30
 
-        For i As Short = 0 To 5 Step 1
+        For i As Short = 0 To 4 Step 1
             mBuf(2 + 6 * i) = &H2
             mBuf(3 + 6 * i) = i + 1
             mBuf(4 + 6 * i) = &H0
@@ -619,7 +619,7 @@ Partial Public Class FrmCANet
         mBuf(0) = &HAA
         mBuf(1) = 30  '6*5=30
 
-        For i As Short = 0 To 5 Step 1
+        For i As Short = 0 To 4 Step 1
             mBuf(2 + 6 * i) = &H3
             mBuf(3 + 6 * i) = i + 1
             mBuf(4 + 6 * i) = &H0
@@ -636,7 +636,7 @@ Partial Public Class FrmCANet
         mBuf(0) = &HAA
         mBuf(1) = 30  '6*5=30
 
-        For i As Short = 0 To 5 Step 1
+        For i As Short = 0 To 4 Step 1
             mBuf(2 + 6 * i) = &H4
             mBuf(3 + 6 * i) = i + 1
             mBuf(4 + 6 * i) = &H0
