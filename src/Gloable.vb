@@ -90,9 +90,9 @@ Module Gloable
     ''' inner pass shifts the pair right one bit and carries the high byte's low bit into the low
     ''' byte's top bit.
     ''' </summary>
-    Public Function CRC16(ByRef indata() As Byte, ByVal datalen As Byte) As UInt16
+    Public Function CRC16(ByRef indata() As Byte, ByVal datalen As Integer) As UInt16
         Dim CRCL As Byte = &HFFS, CRCH As Byte = &HFFS
-        Dim i, j, H, L As Byte
+        Dim i As Integer, j, H, L As Byte
         For i = 0 To datalen - 1
             CRCL = CByte(CRCL Xor indata(i))
             j = 0
@@ -116,7 +116,6 @@ Module Gloable
     ''' </summary>
     Public Function CHKPage(ByVal mbuf() As Byte, ByVal mLen As Integer) As Integer
         Dim crc As Integer
-        ' mLen - 3 is passed as a Byte, so frames longer than 258 bytes overflow.
         crc = CRC16(mbuf, mLen - 3)
         If ((mbuf(0) = &H1) And (mbuf(mLen - 1) = &H1B)) Then
             If ((mbuf(mLen - 3) * &H100 + mbuf(mLen - 2)) = crc) Then
