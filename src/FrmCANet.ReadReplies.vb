@@ -121,13 +121,6 @@ Partial Public Class FrmCANet
     ''' </summary>
     Public Sub doWithUpload()
         Dim iPos As Integer
-        Dim strRuleIP1V6 As String = String.Empty
-
-        Dim strRuleIP2V1 As String = String.Empty
-
-        Dim strRuleIP3V1 As String = String.Empty
-
-        Dim gtemp As Long = 0
 
 
         ' And evaluates both sides, so readBuffer needs at least 4 bytes even when byte 0 is not
@@ -144,20 +137,17 @@ Partial Public Class FrmCANet
                         Case 1
                             ' Str puts a leading space before non-negative numbers, so the bytes
                             ' 192, 168, 0, 1 read " 192. 168. 0. 1".
-                            strRuleIP1V6 = Str(Me.readBuffer(iPos)) & "." & Str(Me.readBuffer(iPos + 1)) & "." & _
+                            Me.ListViewComm.Items(0).SubItems(1).Text = Str(Me.readBuffer(iPos)) & "." & Str(Me.readBuffer(iPos + 1)) & "." & _
                                                           Str(Me.readBuffer(iPos + 2)) & "." & Str(Me.readBuffer(iPos + 3))
-                            Me.ListViewComm.Items(0).SubItems(1).Text = strRuleIP1V6
 
 
                         Case 2
-                            strRuleIP2V1 = Str(Me.readBuffer(iPos)) & "." & Str(Me.readBuffer(iPos + 1)) & "." & _
+                            Me.ListViewComm.Items(1).SubItems(1).Text = Str(Me.readBuffer(iPos)) & "." & Str(Me.readBuffer(iPos + 1)) & "." & _
                                                           Str(Me.readBuffer(iPos + 2)) & "." & Str(Me.readBuffer(iPos + 3))
-                            Me.ListViewComm.Items(1).SubItems(1).Text = strRuleIP2V1
 
                         Case 3
-                            strRuleIP3V1 = Str(Me.readBuffer(iPos)) & "." & Str(Me.readBuffer(iPos + 1)) & "." & _
+                            Me.ListViewComm.Items(2).SubItems(1).Text = Str(Me.readBuffer(iPos)) & "." & Str(Me.readBuffer(iPos + 1)) & "." & _
                                                          Str(Me.readBuffer(iPos + 2)) & "." & Str(Me.readBuffer(iPos + 3))
-                            Me.ListViewComm.Items(2).SubItems(1).Text = strRuleIP3V1
 
                         Case Else
                     End Select
@@ -325,10 +315,8 @@ Partial Public Class FrmCANet
 
 
                 Case &H2
-                    gtemp = Me.readBuffer(14)
 
                 Case &H3
-                    gtemp = Me.readBuffer(14)
 
 
                 Case Else
@@ -343,15 +331,10 @@ Partial Public Class FrmCANet
     ''' </summary>
     Public Sub doWithUploadWifi()
         Dim iPos As Integer
-        Dim strRuleIP1V6 As String = String.Empty
-
-        Dim strRuleIP2V1 As String = String.Empty
-
-        Dim strRuleIP3V1 As String = String.Empty
+        Dim field As String = String.Empty
 
         Dim jk As Short
 
-        Dim gtemp As Long = 0
 
 
         If Me.readBuffer(0) = 16 And Me.readBuffer(3) = 8 Then
@@ -365,26 +348,22 @@ Partial Public Class FrmCANet
                         ' 0 to 3, plus a single byte at 25 for row 4. The frame therefore needs at
                         ' least 26 bytes.
                         Case 1
-                            strRuleIP1V6 = Str(Me.readBuffer(iPos)) & "." & Str(Me.readBuffer(iPos + 1)) & "." & _
+                            Me.ListViewComm.Items(0).SubItems(1).Text = Str(Me.readBuffer(iPos)) & "." & Str(Me.readBuffer(iPos + 1)) & "." & _
                                                           Str(Me.readBuffer(iPos + 2)) & "." & Str(Me.readBuffer(iPos + 3))
-                            Me.ListViewComm.Items(0).SubItems(1).Text = strRuleIP1V6
 
                             iPos = iPos + 4
-                            strRuleIP1V6 = Str(Me.readBuffer(iPos)) & "." & Str(Me.readBuffer(iPos + 1)) & "." & _
+                            Me.ListViewComm.Items(1).SubItems(1).Text = Str(Me.readBuffer(iPos)) & "." & Str(Me.readBuffer(iPos + 1)) & "." & _
                                                           Str(Me.readBuffer(iPos + 2)) & "." & Str(Me.readBuffer(iPos + 3))
-                            Me.ListViewComm.Items(1).SubItems(1).Text = strRuleIP1V6
 
 
                             iPos = iPos + 4
-                            strRuleIP1V6 = Str(Me.readBuffer(iPos)) & "." & Str(Me.readBuffer(iPos + 1)) & "." & _
+                            Me.ListViewComm.Items(2).SubItems(1).Text = Str(Me.readBuffer(iPos)) & "." & Str(Me.readBuffer(iPos + 1)) & "." & _
                                                           Str(Me.readBuffer(iPos + 2)) & "." & Str(Me.readBuffer(iPos + 3))
-                            Me.ListViewComm.Items(2).SubItems(1).Text = strRuleIP1V6
 
 
                             iPos = iPos + 4
-                            strRuleIP1V6 = Str(Me.readBuffer(iPos)) & "." & Str(Me.readBuffer(iPos + 1)) & "." & _
+                            Me.ListViewComm.Items(3).SubItems(1).Text = Str(Me.readBuffer(iPos)) & "." & Str(Me.readBuffer(iPos + 1)) & "." & _
                                                           Str(Me.readBuffer(iPos + 2)) & "." & Str(Me.readBuffer(iPos + 3))
-                            Me.ListViewComm.Items(3).SubItems(1).Text = strRuleIP1V6
 
 
                             iPos = iPos + 4
@@ -395,11 +374,11 @@ Partial Public Class FrmCANet
                             ' Text fields are fixed 20-byte blocks at bytes 9 to 28. Chr turns
                             ' every byte into a character, zero padding included, because the loop
                             ' never stops early.
-                            strRuleIP2V1 = ""
+                            field = ""
                             For jk = 0 To 19
-                                strRuleIP2V1 = strRuleIP2V1 & Chr(Me.readBuffer(iPos + jk))
+                                field = field & Chr(Me.readBuffer(iPos + jk))
                             Next
-                            Me.ListViewComm.Items(5).SubItems(1).Text = strRuleIP2V1
+                            Me.ListViewComm.Items(5).SubItems(1).Text = field
 
 
                         Case 3
@@ -408,28 +387,28 @@ Partial Public Class FrmCANet
                             Me.ListViewComm.Items(6).SubItems(1).Text = Str(Me.readBuffer(iPos))
 
                         Case 4
-                            strRuleIP2V1 = ""
+                            field = ""
                             For jk = 0 To 19
-                                strRuleIP2V1 = strRuleIP2V1 & Chr(Me.readBuffer(iPos + jk))
+                                field = field & Chr(Me.readBuffer(iPos + jk))
                             Next
-                            Me.ListViewComm.Items(7).SubItems(1).Text = strRuleIP2V1
+                            Me.ListViewComm.Items(7).SubItems(1).Text = field
 
                         Case 5
                             Me.ListViewComm.Items(8).SubItems(1).Text = Str(Me.readBuffer(iPos))
 
                         Case 6
-                            strRuleIP2V1 = ""
+                            field = ""
                             For jk = 0 To 19
-                                strRuleIP2V1 = strRuleIP2V1 & Chr(Me.readBuffer(iPos + jk))
+                                field = field & Chr(Me.readBuffer(iPos + jk))
                             Next
-                            Me.ListViewComm.Items(9).SubItems(1).Text = strRuleIP2V1
+                            Me.ListViewComm.Items(9).SubItems(1).Text = field
 
                         Case 7
-                            strRuleIP2V1 = ""
+                            field = ""
                             For jk = 0 To 19
-                                strRuleIP2V1 = strRuleIP2V1 & Chr(Me.readBuffer(iPos + jk))
+                                field = field & Chr(Me.readBuffer(iPos + jk))
                             Next
-                            Me.ListViewComm.Items(10).SubItems(1).Text = strRuleIP2V1
+                            Me.ListViewComm.Items(10).SubItems(1).Text = field
 
                         Case 8
                             Me.ListViewComm.Items(11).SubItems(1).Text = Str(Me.readBuffer(iPos))
@@ -522,10 +501,8 @@ Partial Public Class FrmCANet
 
 
                 Case &H2
-                    gtemp = Me.readBuffer(14)
 
                 Case &H3
-                    gtemp = Me.readBuffer(14)
 
 
                 Case Else
