@@ -28,7 +28,7 @@ Partial Public Class FrmCANet
     Public Function DownLoadPara() As Boolean
         ' Only the first 4 bytes (8 for a filter) are filled before each send, and the same buffer
         ' is reused for every register.
-        Dim buf(200) As Byte, Port As UInt32
+        Dim buf(200) As Byte, value As UInt32
         Dim p() As String
         ReDim p(100)
         Dim i As Integer
@@ -55,11 +55,11 @@ Partial Public Class FrmCANet
         If Not SendDownPara(12, 3, 0, 0, buf, 4) Then Return False
         Thread.Sleep(100)
         ' CAN1 Parameter
-        Port = CType(Val(ListViewCan1.Items(0).SubItems(1).Text), UInt32)
+        value = CType(Val(ListViewCan1.Items(0).SubItems(1).Text), UInt32)
         ' Low byte first: port 502 gives buf(0)=246 and buf(1)=1. The upper two bytes are always
         ' zero, so only 16 bits are kept.
-        buf(0) = CType(Port Mod 256, Byte)
-        buf(1) = CType((Port \ 256) Mod 256, Byte)
+        buf(0) = CType(value Mod 256, Byte)
+        buf(1) = CType((value \ 256) Mod 256, Byte)
         buf(2) = 0
         buf(3) = 0
         ' The third argument is the channel: 0 for the network registers above, 1 for CAN1 and 2
@@ -67,32 +67,32 @@ Partial Public Class FrmCANet
         If Not SendDownPara(2, 2, 1, 0, buf, 4) Then Return False
         Thread.Sleep(100)
 
-        Port = CType(Val(ListViewCan1.Items(1).SubItems(1).Text), UInt32)
+        value = CType(Val(ListViewCan1.Items(1).SubItems(1).Text), UInt32)
         ' Full 32-bit value, low byte first: 250000 (&H3D090) gives 144, 208, 3, 0.
-        buf(0) = CType(Port Mod 256, Byte)
-        buf(1) = CType((Port \ 256) Mod 256, Byte)
-        buf(2) = CType((Port \ 65536) Mod 256, Byte)
-        buf(3) = CType((Port \ 16777216) Mod 256, Byte)
+        buf(0) = CType(value Mod 256, Byte)
+        buf(1) = CType((value \ 256) Mod 256, Byte)
+        buf(2) = CType((value \ 65536) Mod 256, Byte)
+        buf(3) = CType((value \ 16777216) Mod 256, Byte)
         If Not SendDownPara(2, 1, 1, 0, buf, 4) Then Return False
         Thread.Sleep(100)
-        Port = CType(Val(ListViewCan1.Items(2).SubItems(1).Text), UInt32)
+        value = CType(Val(ListViewCan1.Items(2).SubItems(1).Text), UInt32)
         ' Only the low byte is sent. Mod 256 runs before CType, so 300 becomes 44 instead of
         ' overflowing.
-        buf(0) = CType(Port Mod 256, Byte)
+        buf(0) = CType(value Mod 256, Byte)
         buf(1) = 0
         buf(2) = 0
         buf(3) = 0
         If Not SendDownPara(2, 3, 1, 0, buf, 4) Then Return False
         Thread.Sleep(100)
-        Port = CType(Val(ListViewCan1.Items(3).SubItems(1).Text), UInt32)
-        buf(0) = CType(Port Mod 256, Byte)
+        value = CType(Val(ListViewCan1.Items(3).SubItems(1).Text), UInt32)
+        buf(0) = CType(value Mod 256, Byte)
         buf(1) = 0
         buf(2) = 0
         buf(3) = 0
         If Not SendDownPara(2, 4, 1, 0, buf, 4) Then Return False
         Thread.Sleep(100)
-        Port = CType(Val(ListViewCan1.Items(4).SubItems(1).Text), UInt32)
-        buf(0) = CType(Port Mod 256, Byte)
+        value = CType(Val(ListViewCan1.Items(4).SubItems(1).Text), UInt32)
+        buf(0) = CType(value Mod 256, Byte)
         buf(1) = 0
         buf(2) = 0
         buf(3) = 0
@@ -105,9 +105,9 @@ Partial Public Class FrmCANet
         Next i
         If Not SendDownPara(2, 6, 1, 0, buf, 4) Then Return False
         Thread.Sleep(100)
-        Port = CType(Val(ListViewCan1.Items(6).SubItems(1).Text), UInt32)
-        buf(0) = CType(Port Mod 256, Byte)
-        buf(1) = CType((Port \ 256) Mod 256, Byte)
+        value = CType(Val(ListViewCan1.Items(6).SubItems(1).Text), UInt32)
+        buf(0) = CType(value Mod 256, Byte)
+        buf(1) = CType((value \ 256) Mod 256, Byte)
         buf(2) = 0
         buf(3) = 0
         If Not SendDownPara(2, 7, 1, 0, buf, 4) Then Return False
@@ -124,9 +124,9 @@ Partial Public Class FrmCANet
             Thread.Sleep(100)
 
 
-            Port = CType(Val(ListViewCan1.Items(8).SubItems(1).Text), UInt32)
-            buf(0) = CType(Port Mod 256, Byte)
-            buf(1) = CType((Port \ 256) Mod 256, Byte)
+            value = CType(Val(ListViewCan1.Items(8).SubItems(1).Text), UInt32)
+            buf(0) = CType(value Mod 256, Byte)
+            buf(1) = CType((value \ 256) Mod 256, Byte)
             buf(2) = 0
             buf(3) = 0
             If Not SendDownPara(2, &H17, 1, 0, buf, 4) Then Return False
@@ -139,9 +139,9 @@ Partial Public Class FrmCANet
             Next i
             If Not SendDownPara(2, &H26, 1, 0, buf, 4) Then Return False
             Thread.Sleep(100)
-            Port = CType(Val(ListViewCan1.Items(10).SubItems(1).Text), UInt32)
-            buf(0) = CType(Port Mod 256, Byte)
-            buf(1) = CType((Port \ 256) Mod 256, Byte)
+            value = CType(Val(ListViewCan1.Items(10).SubItems(1).Text), UInt32)
+            buf(0) = CType(value Mod 256, Byte)
+            buf(1) = CType((value \ 256) Mod 256, Byte)
             buf(2) = 0
             buf(3) = 0
             If Not SendDownPara(2, &H27, 1, 0, buf, 4) Then Return False
@@ -154,9 +154,9 @@ Partial Public Class FrmCANet
             Next i
             If Not SendDownPara(2, &H36, 1, 0, buf, 4) Then Return False
             Thread.Sleep(100)
-            Port = CType(Val(ListViewCan1.Items(12).SubItems(1).Text), UInt32)
-            buf(0) = CType(Port Mod 256, Byte)
-            buf(1) = CType((Port \ 256) Mod 256, Byte)
+            value = CType(Val(ListViewCan1.Items(12).SubItems(1).Text), UInt32)
+            buf(0) = CType(value Mod 256, Byte)
+            buf(1) = CType((value \ 256) Mod 256, Byte)
             buf(2) = 0
             buf(3) = 0
             If Not SendDownPara(2, &H37, 1, 0, buf, 4) Then Return False
@@ -183,40 +183,40 @@ Partial Public Class FrmCANet
 
 
         ' CAN2 Parameter
-        Port = CType(Val(ListViewCan2.Items(0).SubItems(1).Text), UInt32)
+        value = CType(Val(ListViewCan2.Items(0).SubItems(1).Text), UInt32)
         ' CAN2 uses the same register numbers and byte layout as CAN1, read from ListViewCan2 and
         ' gCANSet(1).
-        buf(0) = CType(Port Mod 256, Byte)
-        buf(1) = CType((Port \ 256) Mod 256, Byte)
+        buf(0) = CType(value Mod 256, Byte)
+        buf(1) = CType((value \ 256) Mod 256, Byte)
         buf(2) = 0
         buf(3) = 0
         If Not SendDownPara(2, 2, 2, 0, buf, 4) Then Return False
         Thread.Sleep(100)
 
 
-        Port = CType(Val(ListViewCan2.Items(1).SubItems(1).Text), UInt32)
-        buf(0) = CType(Port Mod 256, Byte)
-        buf(1) = CType((Port \ 256) Mod 256, Byte)
-        buf(2) = CType((Port \ 65536) Mod 256, Byte)
-        buf(3) = CType((Port \ 16777216) Mod 256, Byte)
+        value = CType(Val(ListViewCan2.Items(1).SubItems(1).Text), UInt32)
+        buf(0) = CType(value Mod 256, Byte)
+        buf(1) = CType((value \ 256) Mod 256, Byte)
+        buf(2) = CType((value \ 65536) Mod 256, Byte)
+        buf(3) = CType((value \ 16777216) Mod 256, Byte)
         If Not SendDownPara(2, 1, 2, 0, buf, 4) Then Return False
         Thread.Sleep(100)
-        Port = CType(Val(ListViewCan2.Items(2).SubItems(1).Text), UInt32)
-        buf(0) = CType(Port Mod 256, Byte)
+        value = CType(Val(ListViewCan2.Items(2).SubItems(1).Text), UInt32)
+        buf(0) = CType(value Mod 256, Byte)
         buf(1) = 0
         buf(2) = 0
         buf(3) = 0
         If Not SendDownPara(2, 3, 2, 0, buf, 4) Then Return False
         Thread.Sleep(100)
-        Port = CType(Val(ListViewCan2.Items(3).SubItems(1).Text), UInt32)
-        buf(0) = CType(Port Mod 256, Byte)
+        value = CType(Val(ListViewCan2.Items(3).SubItems(1).Text), UInt32)
+        buf(0) = CType(value Mod 256, Byte)
         buf(1) = 0
         buf(2) = 0
         buf(3) = 0
         If Not SendDownPara(2, 4, 2, 0, buf, 4) Then Return False
         Thread.Sleep(100)
-        Port = CType(Val(ListViewCan2.Items(4).SubItems(1).Text), UInt32)
-        buf(0) = CType(Port Mod 256, Byte)
+        value = CType(Val(ListViewCan2.Items(4).SubItems(1).Text), UInt32)
+        buf(0) = CType(value Mod 256, Byte)
         buf(1) = 0
         buf(2) = 0
         buf(3) = 0
@@ -230,9 +230,9 @@ Partial Public Class FrmCANet
         Next i
         If Not SendDownPara(2, 6, 2, 0, buf, 4) Then Return False
         Thread.Sleep(100)
-        Port = CType(Val(ListViewCan2.Items(6).SubItems(1).Text), UInt32)
-        buf(0) = CType(Port Mod 256, Byte)
-        buf(1) = CType((Port \ 256) Mod 256, Byte)
+        value = CType(Val(ListViewCan2.Items(6).SubItems(1).Text), UInt32)
+        buf(0) = CType(value Mod 256, Byte)
+        buf(1) = CType((value \ 256) Mod 256, Byte)
         buf(2) = 0
         buf(3) = 0
         If Not SendDownPara(2, 7, 2, 0, buf, 4) Then Return False
@@ -246,9 +246,9 @@ Partial Public Class FrmCANet
             Thread.Sleep(100)
 
 
-            Port = CType(Val(ListViewCan2.Items(8).SubItems(1).Text), UInt32)
-            buf(0) = CType(Port Mod 256, Byte)
-            buf(1) = CType((Port \ 256) Mod 256, Byte)
+            value = CType(Val(ListViewCan2.Items(8).SubItems(1).Text), UInt32)
+            buf(0) = CType(value Mod 256, Byte)
+            buf(1) = CType((value \ 256) Mod 256, Byte)
             buf(2) = 0
             buf(3) = 0
             If Not SendDownPara(2, &H17, 2, 0, buf, 4) Then Return False
@@ -261,9 +261,9 @@ Partial Public Class FrmCANet
             If Not SendDownPara(2, &H26, 2, 0, buf, 4) Then Return False
             Thread.Sleep(100)
 
-            Port = CType(Val(ListViewCan2.Items(10).SubItems(1).Text), UInt32)
-            buf(0) = CType(Port Mod 256, Byte)
-            buf(1) = CType((Port \ 256) Mod 256, Byte)
+            value = CType(Val(ListViewCan2.Items(10).SubItems(1).Text), UInt32)
+            buf(0) = CType(value Mod 256, Byte)
+            buf(1) = CType((value \ 256) Mod 256, Byte)
             buf(2) = 0
             buf(3) = 0
             If Not SendDownPara(2, &H27, 2, 0, buf, 4) Then Return False
@@ -276,9 +276,9 @@ Partial Public Class FrmCANet
             If Not SendDownPara(2, &H36, 2, 0, buf, 4) Then Return False
             Thread.Sleep(100)
 
-            Port = CType(Val(ListViewCan2.Items(12).SubItems(1).Text), UInt32)
-            buf(0) = CType(Port Mod 256, Byte)
-            buf(1) = CType((Port \ 256) Mod 256, Byte)
+            value = CType(Val(ListViewCan2.Items(12).SubItems(1).Text), UInt32)
+            buf(0) = CType(value Mod 256, Byte)
+            buf(1) = CType((value \ 256) Mod 256, Byte)
             buf(2) = 0
             buf(3) = 0
             If Not SendDownPara(2, &H37, 2, 0, buf, 4) Then Return False
