@@ -48,7 +48,6 @@ Partial Public Class FrmCANet
 			' The address must be a literal IP. A malformed string throws into the Catch, which
 			' returns False.
 			Dim ipAd As IPAddress = IPAddress.Parse(mIPAddress)
-			Dim ipEp As IPEndPoint = New IPEndPoint(ipAd, mPort)
 			' The client of an earlier connection is closed first, which ends its read.
 			mTcp.Client.Close()
 			' The TcpClient constructor connects synchronously and throws on refusal or timeout,
@@ -100,7 +99,7 @@ Partial Public Class FrmCANet
 	End Function
 
     Private Sub DoRead(ByVal ar As IAsyncResult)
-        Dim readLen As Integer, i As Integer, str As String = ""
+        Dim readLen As Integer, i As Integer
         ' The read belongs to the client that started it, which mTcp may no longer be.
         Dim tcp As TcpClient = ar.AsyncState
         Try

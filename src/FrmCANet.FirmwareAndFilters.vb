@@ -379,7 +379,6 @@ Partial Public Class FrmCANet
         Dim dtstart As Date
         dtstart = System.DateTime.Now
 
-        Dim snstr As String
         While True
             System.Threading.Thread.Sleep(1)
             System.Windows.Forms.Application.DoEvents()
@@ -388,8 +387,7 @@ Partial Public Class FrmCANet
                 If (readBuffer(0) = 10 And readBuffer(1) = 4) Then
 
                     For i = 0 To 10
-                        snstr = CStr(Chr(readBuffer(5 + i)))
-                        mdeviceSn = mdeviceSn & snstr
+                        mdeviceSn = mdeviceSn & Chr(readBuffer(5 + i))
                     Next
 
                     labSn.Text = "DeviceSN:" & mdeviceSn
@@ -440,7 +438,7 @@ Partial Public Class FrmCANet
             If RecOK Then
                 If (readBuffer(0) = &H10 And readBuffer(5) = &H15) Then
                     For i As Byte = 0 To 10
-                        deviceSn += CStr(Chr(readBuffer(7 + i)))
+                        deviceSn += Chr(readBuffer(7 + i))
                     Next
                 End If
                 ' A reply that does not match still ends the wait, leaving deviceSn empty.
