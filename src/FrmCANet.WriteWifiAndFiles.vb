@@ -132,17 +132,18 @@ Partial Public Class FrmCANet
         Next
         '波特率
         tempLong = Val(ListViewCan1.Items(0).SubItems(1).Text)
-        ' Baud is sent little-endian in two bytes. For example, 1000 gives E8 03 00 00.
+        ' Row 0, the Tcp Port, is sent little-endian in two bytes: 1000 gives E8 03 00 00.
         mBuf(0) = tempLong Mod 256
         mBuf(1) = (tempLong \ 256 Mod 256)
         mBuf(2) = 0
         mBuf(3) = 0
-        ' Para codes do not follow the row order here: baud uses para 2 and canid1 uses para 1.
+        ' Para codes do not follow the row order here: the port (row 0) uses para 2 and the baud
+        ' (row 1) para 1.
         If SendDownPara(2, 2, 1, 0, mBuf, 4) = False Then Return False
         Thread.Sleep(100)
         'canid1
         tempLong = Val(ListViewCan1.Items(1).SubItems(1).Text)
-        ' canid1 is sent as four bytes, little-endian. For example, 0x12345678 gives 78 56 34 12.
+        ' The baud is sent as four bytes, little-endian. For example, 0x12345678 gives 78 56 34 12.
         mBuf(0) = tempLong Mod 256
         mBuf(1) = (tempLong \ 256 Mod 256)
         mBuf(2) = (tempLong \ 65536 Mod 256)
